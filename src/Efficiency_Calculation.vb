@@ -889,6 +889,8 @@ Module Efficiency_Calculation
 
                     Vout(41) = OkA1
                     Vout(28) = OkA2
+                    entalpiaOUTcomp1 = Physical_data.Entalpi(TAC2, Vout(28))
+                    entalpiaOUTcomp2 = Physical_data.Entalpi(TAC1, Vout(41))
 
                     xpO = (Vout(27) - Vin(7)) / (Vin(3) - Vin(7))
                     xnO = (Vin(3) - Vout(23)) / (Vin(3) - Vin(7))
@@ -1170,7 +1172,7 @@ Module Efficiency_Calculation
                 entalpiaOUTcomp1 = Physical_data.Entalpi(TAC2, Vout(28))
                 ' Whatever entalpiaOUTcomp1 loses is added to entalpiaOUTcomp2, so their
                 ' unweighted sum is unchanged.
-                entalpiaOUTcomp2 -= deltaaux - entalpiaOUTcomp1
+                entalpiaOUTcomp2 += deltaaux - entalpiaOUTcomp1
                 'TAC1 new temperature
                 TAC1 = (entalpiaOUTcomp2 / 1000 - 2500 * Vout(41)) / (1.005 + Vout(41) * 1.86)
                 Vout(27) = TAC2
@@ -1199,7 +1201,7 @@ Module Efficiency_Calculation
                     End If
                     deltaaux = entalpiaOUTcomp1
                     entalpiaOUTcomp1 = Physical_data.Entalpi(TAC2, Vout(28))
-                    entalpiaOUTcomp2 -= deltaaux - entalpiaOUTcomp1
+                    entalpiaOUTcomp2 += deltaaux - entalpiaOUTcomp1
 
                     ' Inverts h = 1.005 t + x (2500 + 1.86 t), with h in J/kg, as in the
                     ' associaxial block. Example: h 40000 and x 0.008 give t about 19.6.
@@ -1215,16 +1217,16 @@ Module Efficiency_Calculation
                     Vout(41) = Vin(4) - xpA * (Vin(4) - Vin(8))
                     If Vin(4) > uin1ref Then
                         deltauout1 = Math.Abs(Vout(41) - uin1ref)
-                        Vout(28) = Vout(41) - deltauout1
+                        Vout(28) = Vout(28) - deltauout1
                     Else
                         deltauout1 = Math.Abs(Vout(41) - uin1ref)
-                        Vout(28) = Vout(41) + deltauout1
+                        Vout(28) = Vout(28) + deltauout1
                     End If
                     deltaaux = entalpiaOUTcomp2
                     entalpiaOUTcomp2 = Physical_data.Entalpi(TAC1, Vout(41))
                     entalpiaINcomp1 = Physical_data.Entalpi(Vin(7), Vin(8))
                     entalpiaINcomp2 = Physical_data.Entalpi(Vin(3), Vin(4))
-                    entalpiaOUTcomp1 -= deltaaux - entalpiaOUTcomp2
+                    entalpiaOUTcomp1 += deltaaux - entalpiaOUTcomp2
                     'new imposed temperature
                     TAC2 = (entalpiaOUTcomp1 / 1000 - 2500 * Vout(28)) / (1.005 + Vout(28) * 1.86)
                     Vout(27) = TAC2

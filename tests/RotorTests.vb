@@ -19,24 +19,24 @@ Public Class RotorTests
     End Sub
 
     <Theory>
-    <InlineData(0.71, 0, 1)>
-    <InlineData(0.7099, 0, 2)>
-    <InlineData(0.64, 0, 2)>
-    <InlineData(0.55, 0, 3)>
-    <InlineData(0.45, 0, 4)>
-    <InlineData(0.36, 0, 5)>
-    <InlineData(0.3599, 0, 6)>
-    <InlineData(0.72, 300, 2)>
-    <InlineData(0, 0, 0)>
-    Public Sub EfficiencyClassFollowsTheThresholds(EtaT As Double, DeltaP As Double, Expected As Double)
+    <InlineData(0.71, 0, 0, 1)>
+    <InlineData(0.7099, 0, 0, 2)>
+    <InlineData(0.64, 0, 0, 2)>
+    <InlineData(0.55, 0, 0, 3)>
+    <InlineData(0.45, 0, 0, 4)>
+    <InlineData(0.36, 0, 0, 5)>
+    <InlineData(0.3599, 0, 0, 6)>
+    <InlineData(0.72, 300, 0, 2)>
+    <InlineData(0, 0, 0, 0)>
+    <InlineData(0.8, 0, 51, 0)>
+    Public Sub EfficiencyClassFollowsTheThresholds(EtaT As Double, DeltaP As Double, Status As Double, Expected As Double)
         Dim Vin() As Double = Filled()
         Dim VoutForEfficiency(50) As Double
+        VoutForEfficiency(0) = Status
         VoutForEfficiency(32) = EtaT
         VoutForEfficiency(22) = -DeltaP / 2
         VoutForEfficiency(26) = -DeltaP / 2
         Assert.Equal(Expected, CalculateEfficiencyClass(Vin, VoutForEfficiency))
-        VoutForEfficiency(0) = 51
-        Assert.Equal(0.0, CalculateEfficiencyClass(Vin, VoutForEfficiency))
     End Sub
 
     <Fact>

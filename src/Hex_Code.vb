@@ -51,14 +51,14 @@ Module Hex_Code
         ' Diameters are given in metres and written in millimetres, padded to 4 digits. For
         ' example, 0.8 becomes "0800". A value that is not a whole number of millimetres keeps its
         ' decimal part.
-        Dim DoutSt As String = Convert.ToString(Dout * 1000)
+        Dim DoutSt As String = (Dout * 1000).ToString("G15")
         DoutSt = DoutSt.PadLeft(4, "0"c)
 
         ' Vout(26) and Vout(27) are formatted the same way. The code places the Vout(27) string
         ' first, before the "x".
-        Dim DoutSt_PurgeMin As String = Convert.ToString(DoutPurge * 1000)
+        Dim DoutSt_PurgeMin As String = (DoutPurge * 1000).ToString("G15")
         DoutSt_PurgeMin = DoutSt_PurgeMin.PadLeft(4, "0"c)
-        Dim DoutSt_PurgeMax As String = Convert.ToString(Dout_purgemin * 1000)
+        Dim DoutSt_PurgeMax As String = (Dout_purgemin * 1000).ToString("G15")
         DoutSt_PurgeMax = DoutSt_PurgeMax.PadLeft(4, "0"c)
         ' Vin(18) = 5 gives "EN" whatever the casing choice is.
         If Vin(18) = 5 Then

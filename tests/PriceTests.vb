@@ -42,6 +42,9 @@ Public Class PriceTests
         Dim Code As String = ""
         WheelPrice(PriceVin(1), Code)
         Assert.Equal("EA1100x1100-1000H-018-2BAOO-8ARI-A", Code)
+        ' Casing sizes 0 take D + 0.05 m, written as whole millimetres.
+        WheelPrice(Filled(0, 7, 0.9, 0.0018, 0.2, 0, 3, 0, 0, 2, 9, 1, 1, 1, 0, 12, 0, 0, 0, 0), Code)
+        Assert.Equal("EM0950x0950-0900H-018-2DAOO-9ARI-A", Code)
     End Sub
 
     ' 1001: motor 5 on a 1.0 m wheel without casing; 1003: Vin(19) = 1 above 1.8 m; 1004: motor 7

@@ -393,7 +393,7 @@ Module Efficiency_Calculation
                         sperkM = 2 * sperk * CThermal2 / (1 + CThermal2)
                         Rw2M = 2 * Rw2_1 * CThermal2 / (1 + CThermal2)
                         If phiNum = 0 Then
-                            effH = 0
+                            effHc = 0
                         Else
                             effHc = NtuM2 / (1 + NtuM2) * (1 - 1 / (0.54 * phiNum ^ 0.86)) * (1 - 1 / (NtuM2 ^ 0.51 * phiNum ^ 0.54 * Hratio))
                         End If
@@ -769,8 +769,8 @@ Module Efficiency_Calculation
                     Dim crossed As Boolean
 
                     ' Runs at least once. When deltaH already lies within plus or minus 100,
-                    ' nothing changes. Otherwise TAC1 and TAC2 only ever rise by fixed steps,
-                    ' whatever the sign of deltaH, while shares of xdeltah00 times the latent heat
+                    ' nothing changes. Otherwise TAC1 and TAC2 step up while deltaH is above the band
+                    ' and down while it is below, while shares of xdeltah00 times the latent heat
                     ' move between the outlet enthalpies. A step that jumps straight across the
                     ' band sets crossed and is accepted; only the 50000 cap sets Vout(0) = 51.
                     ' deltaH is taken before each step, as in the other loops.
@@ -800,8 +800,8 @@ Module Efficiency_Calculation
                                     Else
                                         deltaH = entalpiaINcomp1 + entalpiaINcomp2 - entalpiaOUTcomp1 - entalpiaOUTcomp2 - 0.3 * xdeltah00 * Physical_data.HeatVaporization(temp_sat)
                                     End If
-                                    TAC2 = TAC2 + 0.0035
-                                    TAC1 = TAC1 + 0.028
+                                    TAC2 = TAC2 - 0.0035
+                                    TAC1 = TAC1 - 0.028
                                 End If
                             ElseIf dxRound >= 0.007 And Not associaxial Then
                                 If deltaH > 100 Then
@@ -826,8 +826,8 @@ Module Efficiency_Calculation
                                     Else
                                         deltaH = entalpiaINcomp1 + entalpiaINcomp2 - entalpiaOUTcomp1 - entalpiaOUTcomp2 - 0.2 * xdeltah00 * Physical_data.HeatVaporization(temp_sat)
                                     End If
-                                    TAC2 = TAC2 + 0.00165
-                                    TAC1 = TAC1 + 0.005
+                                    TAC2 = TAC2 - 0.00165
+                                    TAC1 = TAC1 - 0.005
                                 End If
                             End If
                         End If
@@ -970,8 +970,8 @@ Module Efficiency_Calculation
                                 Else
                                     deltaH = entalpiaINcomp1 + entalpiaINcomp2 - entalpiaOUTcomp1 - entalpiaOUTcomp2 - 0.3 * xdeltah00 * Physical_data.HeatVaporization(temp_sat)
                                 End If
-                                TAC2 = TAC2 + 0.0035
-                                TAC1 = TAC1 + 0.028
+                                TAC2 = TAC2 - 0.0035
+                                TAC1 = TAC1 - 0.028
                             End If
                         ElseIf dxDiff >= 0.007 And Not associaxial Then
                             If deltaH > 100 Then
@@ -996,8 +996,8 @@ Module Efficiency_Calculation
                                 Else
                                     deltaH = entalpiaINcomp1 + entalpiaINcomp2 - entalpiaOUTcomp1 - entalpiaOUTcomp2 - 0.2 * xdeltah00 * Physical_data.HeatVaporization(temp_sat)
                                 End If
-                                TAC2 = TAC2 + 0.00165
-                                TAC1 = TAC1 + 0.005
+                                TAC2 = TAC2 - 0.00165
+                                TAC1 = TAC1 - 0.005
                             End If
                         End If
                         If (zeroPrev > 100 And deltaH < -100) Or (zeroPrev < -100 And deltaH > 100) Then
@@ -1104,10 +1104,10 @@ Module Efficiency_Calculation
                                 TAC2 = TAC2 - 0.005
                                 TAC1 = TAC1 + 0.0025
                             Else
-                                TAC2 = TAC2 + 0.0025
-                                TAC1 = TAC1 - 0.001
-                                Vout(41) = Vout(41) - 0.000005
-                                Vout(28) = Vout(28) + 0.000007
+                                TAC2 = TAC2 - 0.0025
+                                TAC1 = TAC1 + 0.001
+                                Vout(41) = Vout(41) + 0.000005
+                                Vout(28) = Vout(28) - 0.000007
 
                             End If
                         Else

@@ -74,20 +74,26 @@ Public Class RotorTests
         Assert.Equal(0.0, Vout(50))
     End Sub
 
-    ' Each outlet lies between the inlets, and the two streams' enthalpy (J/kg) is kept.
+    ' Each outlet lies between the inlets, and the two streams' enthalpy (J/kg, weighed by flow) is
+    ' kept. With more outdoor air than extract the balance starts below the band and must step down.
     <Theory>
-    <InlineData(6, 0.0018, 22, 0.008, -5, 0.002)>
-    <InlineData(6, 0.0018, 30, 0.014, 20, 0.008)>
-    <InlineData(7, 0.002, 22, 0.008, -5, 0.002)>
-    Public Sub SorptionWheelsKeepTheEnergyBalance(Material As Double, A1 As Double, t1 As Double, x1 As Double, t2 As Double, x2 As Double)
-        Dim Vout() As Double = RotorCalc(RotorVin(Material, A1, t1, x1, t2, x2))
+    <InlineData(6, 0.0018, 22, 0.008, -5, 0.002, 1.2, 1.2)>
+    <InlineData(6, 0.0018, 30, 0.014, 20, 0.008, 1.2, 1.2)>
+    <InlineData(7, 0.002, 22, 0.008, -5, 0.002, 1.2, 1.2)>
+    <InlineData(6, 0.0018, 22, 0.012, -5, 0.002, 1.0, 1.5)>
+    <InlineData(7, 0.002, 20, 0.008, -15, 0.001, 1.2, 1.5)>
+    Public Sub SorptionWheelsKeepTheEnergyBalance(Material As Double, A1 As Double, t1 As Double, x1 As Double, t2 As Double, x2 As Double, Flow1 As Double, Flow2 As Double)
+        Dim Vin() As Double = RotorVin(Material, A1, t1, x1, t2, x2)
+        Vin(1) = Flow1
+        Vin(5) = Flow2
+        Dim Vout() As Double = RotorCalc(Vin)
 
         Assert.NotEqual(51.0, Vout(0))
         Assert.InRange(Vout(23), t2, t1)
         Assert.InRange(Vout(27), t2, t1)
-        Dim Before As Double = Physical_data.Entalpi(t1, x1) + Physical_data.Entalpi(t2, x2)
-        Dim After As Double = Physical_data.Entalpi(Vout(23), Vout(41)) + Physical_data.Entalpi(Vout(27), Vout(28))
-        Assert.InRange(After - Before, -500.0, 500.0)
+        Dim Before As Double = Flow1 * Physical_data.Entalpi(t1, x1) + Flow2 * Physical_data.Entalpi(t2, x2)
+        Dim After As Double = Flow1 * Physical_data.Entalpi(Vout(23), Vout(41)) + Flow2 * Physical_data.Entalpi(Vout(27), Vout(28))
+        Assert.InRange((After - Before) * 2 / (Flow1 + Flow2), -500.0, 500.0)
     End Sub
 
 End Class

@@ -82,14 +82,14 @@ Module CasingCost_Calculation
                         End If
 
                     ElseIf _lWidth < Math.Round(Dout + 0.1, 4) Then
-                        ' This branch leaves CasingLengthVal at 0, so the length falls back to
-                        ' Dout below.
+                        ' _Wbar is never below _Hbar here, so it gives the length.
                         _Hbar = Dout + 0.1
                         If _lHeigth >= Math.Round(Dout + 0.1, 4) Then
                             _Wbar = _lHeigth
                         ElseIf _lHeigth < Math.Round(Dout + 0.1, 4) Then
                             _Wbar = Dout + 0.1
                         End If
+                        CasingLengthVal = _Wbar - 0.1
                     End If
 
                 Else
@@ -107,14 +107,14 @@ Module CasingCost_Calculation
 
                     ElseIf _lWidth < Math.Round(Dout + 0.05, 4) Then
 
-                        ' This branch also leaves CasingLengthVal at 0, so the length falls back
-                        ' to Dout.
+                        ' Here too _Wbar is never below _Hbar.
                         _Hbar = Dout + 0.05
                         If _lHeigth >= Math.Round(Dout + 0.05, 4) Then
                             _Wbar = _lHeigth
                         ElseIf _lHeigth < Math.Round(Dout + 0.05, 4) Then
                             _Wbar = Dout + 0.05
                         End If
+                        CasingLengthVal = _Wbar - 0.05
 
                     End If
                 End If

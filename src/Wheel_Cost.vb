@@ -154,8 +154,7 @@ Module Wheel_Cost
         Dim SeratStripThickness As Double
 
         ' Only 0 and 1 are handled. Band limits differ between the two cases: with 0 a diameter of
-        ' 1.5 falls in the top band, with 1 it falls in the 1.2 band. In the lowest band of case
-        ' 0, SeratStripThickness stays 0.
+        ' 1.5 falls in the top band, with 1 it falls in the 1.2 band.
         If WheelEntBevTeth = 0 Then
             If ExchDiameterConst >= 0.5 And ExchDiameterConst < 1.2 Then
                 ' At 1.0 m with ChannRadius 0.09: 8 * 0.91 / 2 = 3.64.
@@ -163,7 +162,7 @@ Module Wheel_Cost
                 ' At 1.0 m this gives about 5.089.
                 SeratStripPerimeter = 0.001884955592153876 * ExchDiameterConst * 2700
                 SepMass = Sep_Intern
-                SeratStripPerimeter = 0.001884955592153876 * ExchDiameterConst * 2700
+                SeratStripThickness = 21600 * (0.00017500000000000003 * (ExchDiameterConst - ChannRadius) / 2)
                 SepLength = Sep_Internal
                 Seps_Di = Seps_Di_Int
 

@@ -47,6 +47,30 @@ Public Class PriceTests
         Assert.Equal("EM0950x0950-0900H-018-2DAOO-9ARI-A", Code)
     End Sub
 
+    ' A 1.0 m wheel in a casing 1.5 m high is 1.4 m long, past the 1.1 m that takes 0.276, with
+    ' any motor.
+    <Theory>
+    <InlineData(8)>
+    <InlineData(5)>
+    Public Sub TallCasingTakesTheLongHeight(Motor As Double)
+        Dim Vin() As Double = PriceVin(1)
+        Vin(7) = 0.9
+        Vin(8) = 1.5
+        Vin(10) = Motor
+        Dim Code As String = ""
+        Assert.Equal(0.316, WheelPrice(Vin, Code)(28))
+    End Sub
+
+    ' At 1.0 m both wheel types have 8 separators and the same strips.
+    <Fact>
+    Public Sub BothWheelTypesWeighTheSameAtOneMetre()
+        Dim Vin() As Double = PriceVin(0)
+        Dim Code As String = ""
+        Dim Type0 As Double = WheelPrice(Vin, Code)(25)
+        Vin(17) = 1
+        Assert.Equal(WheelPrice(Vin, Code)(25), Type0, 6)
+    End Sub
+
     ' 1001: motor 5 on a 1.0 m wheel without casing; 1003: Vin(19) = 1 above 1.8 m; 1004: motor 7
     ' from 1.2 m.
     <Theory>

@@ -32,10 +32,7 @@ Module Error_Code_Price
 
                 'warning 
                 ErrConPrice = 1301
-            End If
-
-
-            If Vout(30) > 0 Then
+            ElseIf Vout(30) > 0 Then
 
                 'warning 
                 ErrConPrice = 1302

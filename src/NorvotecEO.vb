@@ -63,7 +63,7 @@ Public Class NorvotecEO
             Dim Vin_Efficiency(20) As Double
             InitializeForEfficiencyClass(Vin, Vin_Efficiency)
             Efficiency(Vin_Efficiency, VoutForEfficiency)
-            If (Vout(0) <> 1305 And Vout(0) <> 1307 And Vout(0) <> 1306) And (Vout(0) <> 51) Then
+            If (VoutForEfficiency(0) <> 1305 And VoutForEfficiency(0) <> 1307 And VoutForEfficiency(0) <> 1306) And (VoutForEfficiency(0) <> 51) Then
 
                 DropPressure(Vin_Efficiency, VoutForEfficiency)
 

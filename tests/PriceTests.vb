@@ -47,8 +47,8 @@ Public Class PriceTests
         Assert.Equal("EM0950x0950-0900H-018-2DAOO-9ARI-A", Code)
     End Sub
 
-    ' A 1.0 m wheel in a casing 1.5 m high is 1.4 m long, past the 1.1 m that takes 0.276, with
-    ' any motor.
+    ' A 1.0 m wheel in a casing 1.5 m high is 1.4 m long, with any motor: longer than the 0.5 to
+    ' 1.1 m that take 0.276, so it takes 0.316.
     <Theory>
     <InlineData(8)>
     <InlineData(5)>

@@ -74,7 +74,7 @@ Public Class RotorTests
         Assert.Equal(0.0, Vout(50))
     End Sub
 
-    ' Each outlet lies between the inlets, and the two streams' enthalpy (J/kg, weighed by flow) is
+    ' Each outlet lies between the inlets, and the two streams' enthalpy (J/kg, weighted by flow) is
     ' kept. With more outdoor air than extract the balance starts below the band and must step down.
     <Theory>
     <InlineData(6, 0.0018, 22, 0.008, -5, 0.002, 1.2, 1.2)>

@@ -72,7 +72,7 @@ Public Class NorvotecEO
         End If
 
         ' This runs last, so its code replaces any earlier status except 51.
-        Error_Code_Price.ErrorCode(Vin, Vout)
+        Error_Code.ErrorCode(Vin, Vout)
 
     End Sub
 

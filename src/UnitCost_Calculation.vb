@@ -12,52 +12,52 @@ Module UnitCost_Calculation
 
         Dim ExchMaterial As Double
         Dim Diameter As Double
-        Dim SurfTreatm As Double
-        Dim BrushMat As Double
+        Dim MotorChoice As Double
+        Dim BeltChoice As Double
         Dim PurgeSect As Double
-        Dim MaxTemper As Double
-        Dim BeltMat As Double
-        Dim CCMaterial As Double
-        Dim ProfileOption As Double
+        Dim SealChoice As Double
+        Dim OptionCode As Double
+        Dim CasingChoice As Double
+        Dim HubType As Double
         Dim RotatDetect As Double
 
         ExchMaterial = Vin(1)
         Diameter = Vin(2)
-        SurfTreatm = Vin(10)
+        MotorChoice = Vin(10)
         PurgeSect = Vin(12)
-        BrushMat = Vin(13)
-        MaxTemper = Vin(19)
+        BeltChoice = Vin(13)
+        SealChoice = Vin(19)
         RotatDetect = Vin(16)
-        CCMaterial = Vin(6)
-        BeltMat = Vin(14)
-        ProfileOption = Vin(9)
+        CasingChoice = Vin(6)
+        OptionCode = Vin(14)
+        HubType = Vin(9)
 
         ' The adjustments below change only local copies. WheelCostCalc and the other calls that
         ' take Vin still see the original values.
         If Diameter >= 0.5 And Diameter <= 1.5 And _
-           MaxTemper = 1 And (SurfTreatm = 8 Or SurfTreatm = 9) And _
-           BrushMat = 1 Then
-            BrushMat = 2
+           SealChoice = 1 And (MotorChoice = 8 Or MotorChoice = 9) And _
+           BeltChoice = 1 Then
+            BeltChoice = 2
         End If
 
-        If ExchMaterial = 1 And ProfileOption = 2 Then
-            ProfileOption = 7
+        If ExchMaterial = 1 And HubType = 2 Then
+            HubType = 7
         End If
 
-        If Diameter >= 1.2 And SurfTreatm = 7 Then
-            SurfTreatm = 6
+        If Diameter >= 1.2 And MotorChoice = 7 Then
+            MotorChoice = 6
         End If
 
-        If (CCMaterial = 3 Or CCMaterial = 1) And ExchMaterial = 1 Then
-            ProfileOption = 7
-        ElseIf (CCMaterial = 3 Or CCMaterial = 1) And _
+        If (CasingChoice = 3 Or CasingChoice = 1) And ExchMaterial = 1 Then
+            HubType = 7
+        ElseIf (CasingChoice = 3 Or CasingChoice = 1) And _
         (ExchMaterial = 0 Or ExchMaterial = 6 Or ExchMaterial = 5 Or _
          ExchMaterial = 7 Or ExchMaterial = 4) Then
-            ProfileOption = 2
+            HubType = 2
         End If
 
         ' Vout(26) to Vout(28) are read only after these three calls, so these calls must stay
-        ' ahead of the strip reads below.
+        ' ahead of the reads below.
         WheelCostCalc(Vin, Vout, WheelMass, WheelCost)
 
         CasingCostCalc(Vin, Vout)
@@ -65,12 +65,12 @@ Module UnitCost_Calculation
         HEXCode(Vin, Vout, NorvotecCode)
 
 
-        Dim SeratedStriplength As Double
-        SeratedStriplength = Vout(26)
-        Dim SeratedStripThickness As Double
-        SeratedStripThickness = Vout(27)
-        Dim SeratedStripNumber As Double
-        SeratedStripNumber = Vout(28)
+        Dim CasingHeight As Double
+        CasingHeight = Vout(26)
+        Dim CasingLength As Double
+        CasingLength = Vout(27)
+        Dim CasingWidth As Double
+        CasingWidth = Vout(28)
         Dim ToTCasingWeightOption As Double
         Casing_OptionWeight(Vin, Vout, ToTCasingWeightOption)
         Dim ToTCasingCostOption As Double
@@ -79,34 +79,34 @@ Module UnitCost_Calculation
         Dim ToTCasingWeightComp As Double
         Dim ToTCasingCostComp As Double
         ToTCasingWeightComp = _
-        MotorWeight(SurfTreatm, Diameter, ExchMaterial) + _
-        BeltWeight(BrushMat, Diameter, SeratedStriplength, SeratedStripThickness) + _
-        SealWeight(MaxTemper, Diameter) + _
-        RotatDetectWeight(RotatDetect, SurfTreatm)
+        MotorWeight(MotorChoice, Diameter, ExchMaterial) + _
+        BeltWeight(BeltChoice, Diameter, CasingHeight, CasingLength) + _
+        SealWeight(SealChoice, Diameter) + _
+        RotatDetectWeight(RotatDetect, MotorChoice)
 
         Dim ToTCasingWeight As Double
         ToTCasingWeight = ToTCasingWeightOption
 
         ToTCasingCostComp = _
-        MotorCost(SurfTreatm, Diameter, ExchMaterial) + _
+        MotorCost(MotorChoice, Diameter, ExchMaterial) + _
         PurgeSectorCost(Diameter, PurgeSect) + _
-        BeltCost(BrushMat, Diameter, SeratedStriplength, SeratedStripThickness) + _
-        SealCost(MaxTemper, Diameter) + _
-        RotatDetectCost(RotatDetect, SurfTreatm)
+        BeltCost(BeltChoice, Diameter, CasingHeight, CasingLength) + _
+        SealCost(SealChoice, Diameter) + _
+        RotatDetectCost(RotatDetect, MotorChoice)
 
         Dim ToTCasingCost As Double
         ToTCasingCost = ToTCasingCostOption
         Dim CasingCost As Double
-        CasingCost = CasingCostAndWeight.CasingCost(SeratedStriplength, _
-                                SeratedStripThickness, SeratedStripNumber, _
-                                CCMaterial, Diameter, CInt(SurfTreatm)) + _
+        CasingCost = CasingCostAndWeight.CasingCost(CasingHeight, _
+                                CasingLength, CasingWidth, _
+                                CasingChoice, Diameter, MotorChoice) + _
                         6.58 * AssemblyCasingTime(Diameter)
 
 
 
-        ' With CCMaterial 0 the casing and component terms drop out, leaving wheel cost and mass.
-        ' CasingWeight below is still called with CCMaterial.
-        If CCMaterial = 0 Then
+        ' With CasingChoice 0 the casing and component terms drop out, leaving wheel cost and mass.
+        ' CasingWeight below is still called with CasingChoice.
+        If CasingChoice = 0 Then
             ToTCasingWeightComp = 0
             ToTCasingWeight = 0
             ToTCasingCostComp = 0
@@ -114,39 +114,39 @@ Module UnitCost_Calculation
             CasingCost = 0
         End If
 
-        Dim ULCM1 As Double 'UnloadedCoreCementMargin
+        Dim Margin As Double
         ' Vin(15) is a percentage: 12 gives 0.12, so Vout(22) is 88 % of Vout(21).
-        ULCM1 = Vin(15) / 100
+        Margin = Vin(15) / 100
         Dim AdditionExchangerMargin As Double
-        Dim CostNumbWheelSep As Double
-        Dim EntrainedWheelCasing As Double
+        Dim ComponentMargin As Double
+        Dim CasingMargin As Double
 
         ' The factors grow with diameter in millimetres: 1.0 m gives 5.4025 and 5.5375. Any other
         ' material leaves both at zero, dropping wheel and casing cost from Vout(21).
         If ExchMaterial = 0 Or ExchMaterial = 1 Or ExchMaterial = 6 Then
             AdditionExchangerMargin = 4.9625 + 0.00044 * (Diameter * 1000)
-            EntrainedWheelCasing = 5.1675 + 0.00037 * (Diameter * 1000)
+            CasingMargin = 5.1675 + 0.00037 * (Diameter * 1000)
         ElseIf ExchMaterial = 5 Or ExchMaterial = 7 Or ExchMaterial = 4 Then
             AdditionExchangerMargin = 4.375 + 0.00025 * (Diameter * 1000)
-            EntrainedWheelCasing = 4.75 + 0.0005 * (Diameter * 1000)
+            CasingMargin = 4.75 + 0.0005 * (Diameter * 1000)
         End If
 
         ' At 1.0 m the factor for treatments other than 8 and 9 is 6.075.
-        If SurfTreatm = 8 Or SurfTreatm = 9 Then
-            CostNumbWheelSep = 5.9
-        Else : CostNumbWheelSep = 5.925 + 0.00015 * (Diameter * 1000)
+        If MotorChoice = 8 Or MotorChoice = 9 Then
+            ComponentMargin = 5.9
+        Else : ComponentMargin = 5.925 + 0.00015 * (Diameter * 1000)
         End If
 
         Vout(21) = WheelCost * AdditionExchangerMargin + _
-                        CasingCost * EntrainedWheelCasing + _
+                        CasingCost * CasingMargin + _
                             (ToTCasingCostComp + ToTCasingCost) _
-                            * CostNumbWheelSep
-        Vout(22) = Vout(21) * (1 - ULCM1)
+                            * ComponentMargin
+        Vout(22) = Vout(21) * (1 - Margin)
 
         Vout(25) = WheelMass + _
-                            CasingWeight(SeratedStriplength, _
-                            SeratedStripThickness, SeratedStripNumber, _
-                            Diameter, CCMaterial) + _
+                            CasingWeight(CasingHeight, _
+                            CasingLength, CasingWidth, _
+                            Diameter, CasingChoice) + _
                             ToTCasingWeightComp + ToTCasingWeight
         NorvotecCodeDescription = NorvotecCode
     End Sub

@@ -21,10 +21,10 @@ Module Efficiency_Calculation
     Sub Efficiency(ByVal Vin() As Double, ByVal Vout() As Double)
         Dim A1 As Double, D1 As Double
         Dim iter As Long
-        Dim Dhyd As Double, A2 As Double, A3 As Double, Dw As Double, sd As Double, Tot As Double, Kg As Double
-        Dim NuCore As Double, NuBypass As Double, rot3 As Double, rot4 As Double, faceArea1 As Double, faceArea2 As Double
-        Dim rot7 As Double, rot8 As Double, yr As Double, rot10 As Double, rot11 As Double
-        Dim speed As Double, tConv As Double, zero As Double, tin1 As Double, tin2 As Double
+        Dim b As Double, perimetre As Double, Dh As Double, frictionFactor As Double, Nu As Double, geometryFactor As Double, subformArea As Double
+        Dim HeatAreaCore As Double, HeatAreaBypass As Double, grossArea1 As Double, grossArea2 As Double, faceArea1 As Double, faceArea2 As Double
+        Dim channels1 As Double, channels2 As Double, yr As Double, matrixMass As Double, solidArea As Double
+        Dim speed As Double, tConv As Double, tin1 As Double, tin2 As Double
         Dim deltatemp As Double, tOut1 As Double, tOut2 As Double, tfGap1 As Double, tfGap2 As Double, uOut1 As Double, uOut2 As Double
         Dim hc01 As Double, hc02 As Double, NtuBypass1 As Double, NtuCore1 As Double, NtuTotal As Double
         Dim effT As Double, effH As Double, ratioH As Double
@@ -36,8 +36,8 @@ Module Efficiency_Calculation
         Dim MposIn As Double, pwSIN As Double, MposOut As Double, mpMax As Double, pwMax As Double, KD2 As Double
         Dim xnO As Double, xpO As Double, xpA As Double, xnA As Double
         Dim Ma1p As Double, Ma2p As Double, OkA1 As Double, OkA2 As Double, deltahsep As Double
-        Dim umidita As Double, entalpiamix As Double, temp_sat As Double, x_sat As Double
-        Dim entalpiamix2 As Double, temp_sat2 As Double, x_sat2 As Double
+        Dim airDensity As Double, phiOut As Double, temp_sat As Double, x_sat As Double
+        Dim phiOut2 As Double, temp_sat2 As Double, x_sat2 As Double
         Dim tac1p As Double, tac2p As Double, TU1p As Double, TU2p As Double, pat As Double
         Dim entalpiaINcomp1 As Double, entalpiaINcomp2 As Double, entalpiaOUTcomp1 As Double, entalpiaOUTcomp2 As Double
         Dim xdeltah00 As Double, xdeltah20 As Double, xdeltah0 As Double, U02 As Double, deltaH As Double
@@ -64,8 +64,8 @@ Module Efficiency_Calculation
         If ((D1 = 0 Or D1 = 1 Or D1 = 6) And (A1 = 14 / 10000 Or A1 = 16 / 10000 Or A1 = 18 / 10000 Or A1 = 20 / 10000 Or A1 = 22 / 10000 Or A1 = 25 / 10000)) OrElse _
             ((D1 = 5 Or D1 = 7 Or D1 = 4) And (A1 = 16 / 10000 Or A1 = 18 / 10000 Or A1 = 20 / 10000 Or A1 = 22 / 10000 Or A1 = 25 / 10000)) Then
             'check whether the combination is present
-            Call Geometry_Characteristics.Geometry(Vin, Dhyd, A2, A3, Dw, sd, Tot, Kg)
-            Call Rotor_Characteristics.rotorChar(Vin, Vout, NuCore, NuBypass, rot3, rot4, faceArea1, faceArea2, rot7, rot8, yr, rot10, rot11)
+            Call Geometry_Characteristics.Geometry(Vin, b, perimetre, Dh, frictionFactor, Nu, geometryFactor, subformArea)
+            Call Rotor_Characteristics.rotorChar(Vin, Vout, HeatAreaCore, HeatAreaBypass, grossArea1, grossArea2, faceArea1, faceArea2, channels1, channels2, yr, matrixMass, solidArea)
 
             speed = 896
             associaxial = False
@@ -163,7 +163,7 @@ Module Efficiency_Calculation
                     End If
                 Else
                     Rw2 = yr * (0.0378 * mb01 ^ 2 + 0.0115 * mb01 - 0.0401)
-                    If Math.Round(Dhyd, 5) = Math.Round(0.00235, 5) Or (A1 = 0.0022 And tMean < 20) Then
+                    If Math.Round(b, 5) = Math.Round(0.00235, 5) Or (A1 = 0.0022 And tMean < 20) Then
                         Rw2 = Rw2 * (0.0296 * mb01 ^ 2 - 0.0875 * mb01 + 1.1525) * 1.5
                     End If
                     If Rw2 <= 0 Then
@@ -293,13 +293,13 @@ Module Efficiency_Calculation
             Do
                 hc01 = Vin(1) * Physical_data.Ce(tin1, 0)
                 hc02 = Vin(5) * Physical_data.Ce(tin2, 0)
-                Qtot = (rot10 - yr) * speed * (Vin(11) / 60)
+                Qtot = (matrixMass - yr) * speed * (Vin(11) / 60)
 
                 densaria11 = Vin(16) / (287 * (tin2 + 273.15))
                 densaria21 = Vin(16) / (287 * (tin1 + 273.15))
 
-                NtuCore0 = sd * Physical_data.K(tin1) / A3
-                NtuBypass0 = sd * Physical_data.K(tin2) / A3
+                NtuCore0 = Nu * Physical_data.K(tin1) / Dh
+                NtuBypass0 = Nu * Physical_data.K(tin2) / Dh
 
                 ' Equal capacity rates match neither branch, so hmin and hmax keep the previous
                 ' pass's values (0 on the first pass). Whenever a branch runs, CThermal2 is
@@ -314,8 +314,8 @@ Module Efficiency_Calculation
                 CThermal2 = hmin / hmax
                 RIF_hmin = Qtot / hmin
 
-                NtuCore1 = NtuCore0 * NuCore / hc01
-                NtuBypass1 = NtuBypass0 * NuBypass / hc02
+                NtuCore1 = NtuCore0 * HeatAreaCore / hc01
+                NtuBypass1 = NtuBypass0 * HeatAreaBypass / hc02
 
                 ' Series combination, with the larger-capacity side weighted by the capacity
                 ' ratio. Example: hc01 1, hc02 2, NtuBypass1 4 and NtuCore1 2 give 1 / (0.5 * 0.25
@@ -580,7 +580,7 @@ Module Efficiency_Calculation
                 ' NtuM), and corrF is 1. Example: lambdaW 0.01, NtuM 10 and CThermal2 0.8 give
                 ' deltaEff about 0.0079 and corrF about 0.993. NtuM is set in this pass only when
                 ' CThermal2 < 1; otherwise it is left from an earlier pass.
-                lambdaW = kWall * rot11 / (Vin(13) * hmin)
+                lambdaW = kWall * solidArea / (Vin(13) * hmin)
                 sqrtW = Math.Sqrt(lambdaW * NtuM / (1 + lambdaW * NtuM))
                 deltaEff = 1 / (1 + NtuM * (1 + lambdaW * sqrtW) / (1 + lambdaW * NtuM)) - 1 / (1 + NtuM)
                 corrF = 1 - deltaEff / (2 - CThermal2)
@@ -679,7 +679,7 @@ Module Efficiency_Calculation
                 tin2 = tfGap1
                 tin1 = tfGap2
                 iter = iter + 1
-            Loop Until (Math.Abs(tConv) <= 0.0001 And Math.Abs(zero) <= 0.00001) Or (Double.IsNaN(tConv) Or Double.IsInfinity(tConv)) Or iter = 50000
+            Loop Until (Math.Abs(tConv) <= 0.0001) Or (Double.IsNaN(tConv) Or Double.IsInfinity(tConv)) Or iter = 50000
 
             ' Exits before this sub writes any result apart from Vout(0).
             If Double.IsNaN(tConv) Or Double.IsInfinity(tConv) Or iter = 50000 Then
@@ -697,8 +697,8 @@ Module Efficiency_Calculation
             TU2p = Vin(5)
             pat = Vin(16)
             If Vin(9) = 0 Or Vin(9) = 1 Then
-                Call Mollier_Intern.MollierIntern_Calc(Vin(9), Ma2p, pat, Vin(4), umidita, entalpiamix, temp_sat, x_sat)
-                Call Mollier_Intern.MollierIntern_Calc(Vin(9), Ma1p, pat, Vin(8), umidita, entalpiamix2, temp_sat2, x_sat2)
+                Call Mollier_Intern.MollierIntern_Calc(Vin(9), Ma2p, pat, Vin(4), airDensity, phiOut, temp_sat, x_sat)
+                Call Mollier_Intern.MollierIntern_Calc(Vin(9), Ma1p, pat, Vin(8), airDensity, phiOut2, temp_sat2, x_sat2)
 
                 ' x_sat at outlet temperature Ma2p is at least the inlet humidity Vin(4), so both
                 ' humidities pass through unchanged.
@@ -870,8 +870,8 @@ Module Efficiency_Calculation
             ElseIf Vin(9) = 6 Then
                 Vout(41) = uOut1
                 Vout(28) = uOut2
-                Call Mollier_Intern.MollierIntern_Calc(Vin(9), Ma2p, pat, Vout(41), umidita, entalpiamix, temp_sat, x_sat)
-                Call Mollier_Intern.MollierIntern_Calc(Vin(9), Ma1p, pat, Vout(28), umidita, entalpiamix2, temp_sat2, x_sat2)
+                Call Mollier_Intern.MollierIntern_Calc(Vin(9), Ma2p, pat, Vout(41), airDensity, phiOut, temp_sat, x_sat)
+                Call Mollier_Intern.MollierIntern_Calc(Vin(9), Ma1p, pat, Vout(28), airDensity, phiOut2, temp_sat2, x_sat2)
 
                 If x_sat >= Vout(41) Then
 
@@ -1045,8 +1045,8 @@ Module Efficiency_Calculation
                 TAC1 = tOut1
                 Vout(41) = uOut1
                 Vout(28) = uOut2
-                Call Mollier_Intern.MollierIntern_Calc(Vin(9), TAC1, pat, Vout(41), umidita, entalpiamix, temp_sat, x_sat)
-                Call Mollier_Intern.MollierIntern_Calc(Vin(9), TAC2, pat, Vout(28), umidita, entalpiamix2, temp_sat2, x_sat2)
+                Call Mollier_Intern.MollierIntern_Calc(Vin(9), TAC1, pat, Vout(41), airDensity, phiOut, temp_sat, x_sat)
+                Call Mollier_Intern.MollierIntern_Calc(Vin(9), TAC2, pat, Vout(28), airDensity, phiOut2, temp_sat2, x_sat2)
                 ' Humidity above saturation at TAC1 is capped at x_sat, and the excess is added
                 ' one for one to Vout(28).
                 If x_sat <= Vout(41) Then

@@ -10,9 +10,9 @@ Module Pressure_Drop
         Dim b As Double, perimetre As Double, Dh As Double, frictionFactor As Double
         Dim Nu As Double, geometryFactor As Double, subformArea As Double
         Geometry_Characteristics.Geometry(Vin, b, perimetre, Dh, frictionFactor, Nu, geometryFactor, subformArea)
-        Dim NuCore As Double, NuBypass As Double, rot3 As Double, rot4 As Double, faceArea1 As Double, faceArea2 As Double
-        Dim rot7 As Double, rot8 As Double, yr As Double, rot10 As Double, rot11 As Double
-        Rotor_Characteristics.rotorChar(Vin, Vout, NuCore, NuBypass, rot3, rot4, faceArea1, faceArea2, rot7, rot8, yr, rot10, rot11)
+        Dim HeatAreaCore As Double, HeatAreaBypass As Double, grossArea1 As Double, grossArea2 As Double, faceArea1 As Double, faceArea2 As Double
+        Dim channels1 As Double, channels2 As Double, yr As Double, matrixMass As Double, solidArea As Double
+        Rotor_Characteristics.rotorChar(Vin, Vout, HeatAreaCore, HeatAreaBypass, grossArea1, grossArea2, faceArea1, faceArea2, channels1, channels2, yr, matrixMass, solidArea)
 
         Dim s As Integer
         Dim FreeArea As Double

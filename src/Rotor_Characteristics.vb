@@ -7,11 +7,11 @@ Module Rotor_Characteristics
     ''' face is split equally between the two streams. Areas in m², masses in kg.
     ''' </summary>
     Sub rotorChar(ByVal Vin() As Double, ByVal Vout() As Double, _
-                  ByRef NuCore As Double, ByRef NuBypass As Double, _
-                  ByRef rot3 As Double, ByRef rot4 As Double, _
+                  ByRef HeatAreaCore As Double, ByRef HeatAreaBypass As Double, _
+                  ByRef grossArea1 As Double, ByRef grossArea2 As Double, _
                   ByRef faceArea1 As Double, ByRef faceArea2 As Double, _
-                  ByRef rot7 As Double, ByRef rot8 As Double, _
-                  ByRef yr As Double, ByRef rot10 As Double, ByRef rot11 As Double)
+                  ByRef channels1 As Double, ByRef channels2 As Double, _
+                  ByRef yr As Double, ByRef matrixMass As Double, ByRef solidArea As Double)
         Dim b As Double
         Dim perimetre As Double
         Dim Dh As Double
@@ -36,14 +36,14 @@ Module Rotor_Characteristics
         Dim l As Double = 2 * subformArea / b
         Dim Waves As Double = FaceArea / (Vin(12) * l)
 
-        rot3 = FaceArea / 2
-        rot4 = FaceArea / 2
-        rot7 = Waves
-        rot8 = Waves
-        NuCore = rot7 * perimetre * Depth
-        NuBypass = rot8 * perimetre * Depth
-        faceArea1 = rot8 * subformArea
-        faceArea2 = rot7 * subformArea
+        grossArea1 = FaceArea / 2
+        grossArea2 = FaceArea / 2
+        channels1 = Waves
+        channels2 = Waves
+        HeatAreaCore = channels1 * perimetre * Depth
+        HeatAreaBypass = channels2 * perimetre * Depth
+        faceArea1 = channels2 * subformArea
+        faceArea2 = channels1 * subformArea
 
         ' Each wave takes one flat and one corrugated foil, together one perimetre long.
         Dim FoilArea As Double = Waves * perimetre * Depth
@@ -61,8 +61,8 @@ Module Rotor_Characteristics
         End If
 
         yr = CoatingDensity * 0.00005 * FoilArea
-        rot10 = 2700 * FoilThick * FoilArea + yr
-        rot11 = FoilArea / Depth * FoilThick
+        matrixMass = 2700 * FoilThick * FoilArea + yr
+        solidArea = FoilArea / Depth * FoilThick
 
     End Sub
 

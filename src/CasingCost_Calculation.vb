@@ -1,6 +1,6 @@
 Module CasingCost_Calculation
     ''' <summary>
-    ''' Reads Vin(2) Dout, Vin(6) the geometry code, Vin(7) the width, Vin(8) the height and Vin(10)
+    ''' Reads Vin(2) Dout, Vin(6) the casing choice, Vin(7) the width, Vin(8) the height and Vin(10)
     ''' the motor choice. It writes Vout(26) to Vout(28), so Vout needs at least 29 entries.
     ''' </summary>
     Sub CasingCostCalc(ByVal Vin() As Double, ByVal Vout() As Double)
@@ -13,10 +13,10 @@ Module CasingCost_Calculation
         Dim MotorChoice As Double
         Dim CasingLengthCorrected As Double
         Dim CasingHeigthCorrected As Double
-        Dim GeometryCCD As Double
+        Dim CasingChoice As Double
 
 
-        GeometryCCD = Vin(6)
+        CasingChoice = Vin(6)
 
         Dout = Vin(2)
         _lWidth = Vin(7)
@@ -24,15 +24,15 @@ Module CasingCost_Calculation
         MotorChoice = Vin(10)
 
 
-        ' Geometry codes other than 0, 1 and 3, and motor choices outside 0 and 5 to 9, leave both
+        ' Casing choices other than 0, 1 and 3, and motor choices outside 0 and 5 to 9, leave both
         ' bars and the length at 0.
-        If GeometryCCD = 0 Then
+        If CasingChoice = 0 Then
             _Hbar = 0
             _Wbar = 0
             CasingLengthVal = 0
 
 
-        ElseIf GeometryCCD = 1 Or GeometryCCD = 3 Then
+        ElseIf CasingChoice = 1 Or CasingChoice = 3 Then
             If MotorChoice = 8 Or MotorChoice = 9 Or MotorChoice = 0 Then
 
                 ' Each side is raised to at least Dout + 0.05, and the length is the larger side
@@ -134,11 +134,10 @@ Module CasingCost_Calculation
             CasingHeigthCorrected = Math.Round(0.276, 3)
         Else : CasingHeigthCorrected = Math.Round(0.316, 3)
         End If
-        GeometryCCD = CasingHeigthCorrected
         'AND Directly Call the dimension as a Casing Height
         Vout(26) = _Hbar
         Vout(27) = _Wbar
-        Vout(28) = GeometryCCD
+        Vout(28) = CasingHeigthCorrected
 
 
     End Sub

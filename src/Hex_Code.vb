@@ -7,15 +7,15 @@ Module Hex_Code
 
         Dim Material As Double 'Material Choice                       Vin(1)
         Dim Dout As Double   'Rotor diameter                       Vin(2)
-        Dim Dline_Casing As Double
-        Dim Dld_rotor As Double
+        Dim ChannelHeight As Double
+        Dim AxialLength As Double
         Dim RotorPositionCode As Double
         Dim CasingChoice As Double             'Casing Choice                       Vin(6)
-        Dim DoutPurge As Double
+        Dim CasingHeight As Double
         Dim HubType As Double
         Dim DriveCode As Double
         Dim DrivePlatsCode As Double
-        Dim Transversion As Double
+        Dim PurgeSectorCode As Double
         Dim BeltCode As Double
         Dim OptionCode As Double                  'OptionCode                       Vin(14)
         Dim RotationDetectorCode As Double
@@ -27,18 +27,18 @@ Module Hex_Code
 
         Material = Vin(1)
         Dout = Vin(2)
-        Dline_Casing = Vin(3)
-        Dld_rotor = Vin(4)
+        ChannelHeight = Vin(3)
+        AxialLength = Vin(4)
         RotorPositionCode = Vin(5)
         CasingChoice = Vin(6)
 
-        DoutPurge = Vout(26)
-        Dim Dout_purgemin As Double = Vout(27)
+        CasingHeight = Vout(26)
+        Dim CasingLength As Double = Vout(27)
 
         HubType = Vin(9)
         DriveCode = Vin(10)
         DrivePlatsCode = Vin(11)
-        Transversion = Vin(12)
+        PurgeSectorCode = Vin(12)
         BeltCode = Vin(13)
         OptionCode = Vin(14)
         RotationDetectorCode = Vin(16)
@@ -56,10 +56,10 @@ Module Hex_Code
 
         ' Vout(26) and Vout(27) are formatted the same way. The code places the Vout(27) string
         ' first, before the "x".
-        Dim DoutSt_PurgeMin As String = (DoutPurge * 1000).ToString("G15")
-        DoutSt_PurgeMin = DoutSt_PurgeMin.PadLeft(4, "0"c)
-        Dim DoutSt_PurgeMax As String = (Dout_purgemin * 1000).ToString("G15")
-        DoutSt_PurgeMax = DoutSt_PurgeMax.PadLeft(4, "0"c)
+        Dim CasingHeightSt As String = (CasingHeight * 1000).ToString("G15")
+        CasingHeightSt = CasingHeightSt.PadLeft(4, "0"c)
+        Dim CasingLengthSt As String = (CasingLength * 1000).ToString("G15")
+        CasingLengthSt = CasingLengthSt.PadLeft(4, "0"c)
         ' Vin(18) = 5 gives "EN" whatever the casing choice is.
         If Vin(18) = 5 Then
             TypeAxialOrMoller = "EN"
@@ -70,20 +70,20 @@ Module Hex_Code
             TypeAxialOrMoller = "E"
         End If
 
-        ' Short code: Dld_rotor goes in millimetres, and Dline_Casing is multiplied by 10000 with
+        ' Short code: AxialLength goes in millimetres, and ChannelHeight is multiplied by 10000 with
         ' a leading "0". For example, 0.0018 gives "018". The segment "OO-0-220" is fixed.
         ' Math.Round rounds halves to even.
         If TypeAxialOrMoller = "O" Or TypeAxialOrMoller = "EN" Then
             NorvotecCode = TypeAxialOrMoller.Trim + MaterialChoiceDescription(Material) + DoutSt + HEXPositionDescription(WheelOrientation) + "-" + _
-                            Convert.ToString(Math.Round(Dld_rotor * 1000, 0)) + "-" + "0" & Convert.ToString(Math.Round(Dline_Casing * 10000, 0)) + "-" + _
+                            Convert.ToString(Math.Round(AxialLength * 1000, 0)) + "-" + "0" & Convert.ToString(Math.Round(ChannelHeight * 10000, 0)) + "-" + _
                             NaveDescription(HubType, Material) + "OO" & "-" & "0-220"
         Else
             ' Full casing code. Each helper adds a fixed-order segment, and unmatched inputs put
             ' "Not Valid" or "0" into the string.
-            NorvotecCode = TypeAxialOrMoller.Trim + MaterialChoiceDescription(Material) + DoutSt_PurgeMax + "x" + DoutSt_PurgeMin + "-" + DoutSt + HEXPositionDescription(WheelOrientation) + "-" + _
-                            "0" & Convert.ToString(Math.Round(Dline_Casing * 10000, 0)) + "-" + _
+            NorvotecCode = TypeAxialOrMoller.Trim + MaterialChoiceDescription(Material) + CasingLengthSt + "x" + CasingHeightSt + "-" + DoutSt + HEXPositionDescription(WheelOrientation) + "-" + _
+                            "0" & Convert.ToString(Math.Round(ChannelHeight * 10000, 0)) + "-" + _
                             NaveDescription(HubType, Material) + CasingCodeDescription(CasingChoice, RotorPositionCode) _
-                                                               + PurgeSectorDescription(Transversion) _
+                                                               + PurgeSectorDescription(PurgeSectorCode) _
                                                                + OptionDescritpion(OptionCode) + "-" _
                                                                + DriveChoiceDescription(DriveCode, Dout) _
                                                                + DrivePlatsDescription(DrivePlatsCode) _

@@ -21,13 +21,13 @@ Module Labour_Time
 
     ''' <summary>
     ''' Winding the matrix: the wound strip length in m (WheelCostCalc's ChMatrAreaVax) at a fixed
-    ''' winding speed. ChannRadius is the hub (m), ChannHydrDiam and ChannThick the channel height
+    ''' winding speed. ChannRadius is the hub (m), b and ChannThick the channel height
     ''' and foil thickness (m).
     ''' </summary>
     Function SpinningTime(ByVal D As Double, ByVal ChannRadius As Double, _
-                          ByVal ChannHydrDiam As Double, ByVal ChannThick As Double) As Double
+                          ByVal b As Double, ByVal ChannThick As Double) As Double
         Dim StripLength As Double
-        StripLength = (Math.PI / 4) * ((D - 0.006) ^ 2 - ChannRadius ^ 2) / (ChannHydrDiam + 2 * ChannThick)
+        StripLength = (Math.PI / 4) * ((D - 0.006) ^ 2 - ChannRadius ^ 2) / (b + 2 * ChannThick)
         ' 300 m of strip wound an hour.
         Return StripLength / 300
     End Function

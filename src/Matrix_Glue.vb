@@ -2,11 +2,11 @@ Module Matrix_Glue
 
     ''' <summary>
     ''' Glue in the wound matrix, in kg: along the wound strip (hub and foil as WheelCostCalc takes
-    ''' them) and at the separators, whose count follows WheelCostCalc's bands for the wheel type
-    ''' WheelEntBevTeth. D and ChannHydrDiam in metres.
+    ''' them) and at the separators, whose count follows WheelCostCalc's bands for WheelOrientation.
+    ''' D and b in metres.
     ''' </summary>
     Function GlueMatrixWeight(ByVal D As Double, ByVal Material As Double, _
-                              ByVal ChannHydrDiam As Double, ByVal WheelEntBevTeth As Double) As Double
+                              ByVal b As Double, ByVal WheelOrientation As Double) As Double
         Dim Hub As Double
         Dim FoilThick As Double
         Dim Separators As Double
@@ -23,9 +23,9 @@ Module Matrix_Glue
         ElseIf Material = 0 Or Material = 6 Or Material = 5 Or Material = 7 Or Material = 4 Then
             FoilThick = 0.05 / 1000
         End If
-        StripLength = (Math.PI / 4) * ((D - 0.006) ^ 2 - Hub ^ 2) / (ChannHydrDiam + 2 * FoilThick)
+        StripLength = (Math.PI / 4) * ((D - 0.006) ^ 2 - Hub ^ 2) / (b + 2 * FoilThick)
 
-        If WheelEntBevTeth = 1 Then
+        If WheelOrientation = 1 Then
             If D <= 0.8 Then
                 Separators = 4
             ElseIf D <= 1.5 Then

@@ -2,40 +2,40 @@ Imports System.Math
 Module Wheel_Cost
 
     ''' <summary>
-    ''' Fills WheelMass and WheelCost from Vin. Diameters, materials or WheelEntBevTeth values
+    ''' Fills WheelMass and WheelCost from Vin. Diameters, materials or WheelOrientation values
     ''' outside the cases below leave their terms at zero rather than raising an error.
     ''' </summary>
     Public Sub WheelCostCalc(ByVal Vin() As Double, ByVal Vout() As Double, _
                              ByRef WheelMass As Double, ByRef WheelCost As Double)
 
-        Dim ChannHydrDiam As Double
-        Dim ChannAngProj As Double
-        Dim NumbSupporPoint As Double
-        Dim ChannWallThick As Double
-        Dim CasingToWheelGap As Double
-        Dim HubCylinderChamf As Double
-        Dim SeratedStriplength As Double
-        Geometry_Characteristics_Price.GeometryPrice(Vin, ChannHydrDiam, ChannAngProj, _
-                NumbSupporPoint, ChannWallThick, CasingToWheelGap, HubCylinderChamf, _
-                SeratedStriplength)
+        Dim b As Double
+        Dim perimetre As Double
+        Dim Dh As Double
+        Dim frictionFactor As Double
+        Dim Nu As Double
+        Dim geometryFactor As Double
+        Dim subformArea As Double
+        Geometry_Characteristics_Price.GeometryPrice(Vin, b, perimetre, _
+                Dh, frictionFactor, Nu, geometryFactor, _
+                subformArea)
 
         Dim ExchDiameterConst As Double
         Dim AxialLength As Double
         Dim ExchMaterial As Double
-        Dim WheelEntBevTeth As Double
-        Dim WheelDiam As Double
+        Dim WheelOrientation As Double
+        Dim FoilArea As Double
         Dim ChannRadius As Double
-        Dim SurfTreatm As Double
+        Dim HubType As Double
         ExchDiameterConst = Vin(2)
         AxialLength = Vin(4)
         ExchMaterial = Vin(1)
-        WheelEntBevTeth = Vin(17)
-        SurfTreatm = Vin(9)
+        WheelOrientation = Vin(17)
+        HubType = Vin(9)
 
-        ' Material 1 is excluded from the treatment-2 cost table below, so this remap to 7 is what
+        ' Material 1 is excluded from the hub-type-2 cost table below, so this remap to 7 is what
         ' gives it nonzero chamber and brush costs.
-        If ExchMaterial = 1 And SurfTreatm = 2 Then
-            SurfTreatm = 7
+        If ExchMaterial = 1 And HubType = 2 Then
+            HubType = 7
         End If
 
         Dim UnitMassFunctioChannBack As Double
@@ -57,61 +57,61 @@ Module Wheel_Cost
         Dim ChannRibThick As Double
         Dim TangThick As Double
 
-        ' Divides the area by the channel pitch, so ChannHydrDiam from GeometryPrice must be
-        ' nonzero. Unlisted materials leave ChMatrAreaVax at 0 and every mass term below at zero.
+        ' Divides the area by the channel pitch, so b from GeometryPrice must be nonzero.
+        ' Unlisted materials leave ChMatrAreaVax at 0 and every mass term below at zero.
         If ExchMaterial = 0 Then
             ChannThick = 0.05 / 1000
-            ChMatrAreaVax = SurfaceMatr / (ChannHydrDiam + 2 * ChannThick)
+            ChMatrAreaVax = SurfaceMatr / (b + 2 * ChannThick)
         ElseIf ExchMaterial = 1 Then
             ChannThick = 0.07 / 1000
-            ChMatrAreaVax = SurfaceMatr / (ChannHydrDiam + 2 * ChannThick)
+            ChMatrAreaVax = SurfaceMatr / (b + 2 * ChannThick)
         ElseIf ExchMaterial = 6 Then
             ChannThick = 0.05 / 1000
             ChannRibThick = 0.05 / 1000
             TangThick = 0.05 / 1000
             ChMatrAreaVax = SurfaceMatr / _
-                (ChannHydrDiam + ChannThick + ChannRibThick + TangThick)
+                (b + ChannThick + ChannRibThick + TangThick)
         ElseIf ExchMaterial = 5 Or ExchMaterial = 7 Or _
         ExchMaterial = 4 Then
             ChannThick = 0.05 / 1000
             ChannRibThick = 0.05 / 1000
             TangThick = 0.05 / 1000
             ChMatrAreaVax = SurfaceMatr / _
-                (ChannHydrDiam + ChannThick + ChannRibThick + TangThick)
+                (b + ChannThick + ChannRibThick + TangThick)
         End If
 
         ' Holds the product of ChMatrAreaVax and AxialLength; it is multiplied by a wall thickness
         ' and a density below to give a mass.
-        WheelDiam = ChMatrAreaVax * AxialLength
+        FoilArea = ChMatrAreaVax * AxialLength
 
         Dim ToTRotorMaterialMass As Double
         Dim ChanRibMass As Double
 
-        Dim HubMass As Double
+        Dim FoilMass As Double
 
-        ' Materials 0 and 1 carry the hub as (1 + HubCylinderChamf) with no rib mass. The others
+        ' Materials 0 and 1 carry the foil as (1 + geometryFactor) with no rib mass. The others
         ' add a separate rib term using a per-material density.
         If ExchMaterial = 0 Or ExchMaterial = 1 Then
             ChanRibMass = 0
-            HubMass = UnitMassFunctioChannBack * WheelDiam * ChannThick * (1 + HubCylinderChamf)
+            FoilMass = UnitMassFunctioChannBack * FoilArea * ChannThick * (1 + geometryFactor)
         ElseIf ExchMaterial = 6 Then
-            ChanRibMass = 700 * WheelDiam * TangThick + _
-            UnitMassFunctioChannBack * WheelDiam * ChannRibThick
-            HubMass = UnitMassFunctioChannBack * WheelDiam * ChannThick * HubCylinderChamf
+            ChanRibMass = 700 * FoilArea * TangThick + _
+            UnitMassFunctioChannBack * FoilArea * ChannRibThick
+            FoilMass = UnitMassFunctioChannBack * FoilArea * ChannThick * geometryFactor
         ElseIf ExchMaterial = 5 Then
-            ChanRibMass = 700 * WheelDiam * TangThick + _
-            UnitMassFunctioChannBack * WheelDiam * ChannRibThick
-            HubMass = UnitMassFunctioChannBack * WheelDiam * ChannThick * HubCylinderChamf
+            ChanRibMass = 700 * FoilArea * TangThick + _
+            UnitMassFunctioChannBack * FoilArea * ChannRibThick
+            FoilMass = UnitMassFunctioChannBack * FoilArea * ChannThick * geometryFactor
         ElseIf ExchMaterial = 4 Then
-            ChanRibMass = 730 * WheelDiam * TangThick + _
-            UnitMassFunctioChannBack * WheelDiam * ChannRibThick
-            HubMass = UnitMassFunctioChannBack * WheelDiam * ChannThick * HubCylinderChamf
+            ChanRibMass = 730 * FoilArea * TangThick + _
+            UnitMassFunctioChannBack * FoilArea * ChannRibThick
+            FoilMass = UnitMassFunctioChannBack * FoilArea * ChannThick * geometryFactor
         ElseIf ExchMaterial = 7 Then
-            ChanRibMass = 760 * WheelDiam * TangThick + _
-            UnitMassFunctioChannBack * WheelDiam * ChannRibThick
-            HubMass = UnitMassFunctioChannBack * WheelDiam * ChannThick * HubCylinderChamf
+            ChanRibMass = 760 * FoilArea * TangThick + _
+            UnitMassFunctioChannBack * FoilArea * ChannRibThick
+            FoilMass = UnitMassFunctioChannBack * FoilArea * ChannThick * geometryFactor
         End If
-        ToTRotorMaterialMass = HubMass + ChanRibMass
+        ToTRotorMaterialMass = FoilMass + ChanRibMass
 
         Dim Seps_Diam_Int As Double
         Dim Seps_Diam_Ext As Double
@@ -155,7 +155,7 @@ Module Wheel_Cost
 
         ' Only 0 and 1 are handled. Band limits differ between the two cases: with 0 a diameter of
         ' 1.5 falls in the top band, with 1 it falls in the 1.2 band.
-        If WheelEntBevTeth = 0 Then
+        If WheelOrientation = 0 Then
             If ExchDiameterConst >= 0.5 And ExchDiameterConst < 1.2 Then
                 ' At 1.0 m with ChannRadius 0.09: 8 * 0.91 / 2 = 3.64.
                 SeparatorWidt = 8 * (ExchDiameterConst - ChannRadius) / 2
@@ -182,7 +182,7 @@ Module Wheel_Cost
                 SepLength = Sep_External
                 Seps_Di = Seps_Di_Ext
             End If
-        ElseIf WheelEntBevTeth = 1 Then
+        ElseIf WheelOrientation = 1 Then
             If ExchDiameterConst >= 0.5 And ExchDiameterConst <= 0.8 Then
                 SeparatorWidt = 4 * (ExchDiameterConst - ChannRadius) / 2
                 SeratStripPerimeter = 0.001884955592153876 * ExchDiameterConst * 2700
@@ -226,11 +226,11 @@ Module Wheel_Cost
         Dim ChMCostOfAxSpriAllWheLength As Double
         Dim BrushSealCost As Double
         Dim BrushCost As Double
-        Dim BrushMass As Double
+        Dim WheelBrushCost As Double
         Dim ChamMaterCostBiRibAllWheLength As Double
         Dim UnitChamMaterialCost As Double
-        ' Any other treatment and material combination leaves every cost here at 0.
-        If SurfTreatm = 2 And (ExchMaterial = 0 Or _
+        ' Any other hub type and material combination leaves every cost here at 0.
+        If HubType = 2 And (ExchMaterial = 0 Or _
         ExchMaterial = 6 Or ExchMaterial = 5 Or _
         ExchMaterial = 4 Or ExchMaterial = 7) Then
             ChMCostOfAxiSpriLength = 14.252
@@ -239,7 +239,7 @@ Module Wheel_Cost
             ChMCostOfAxSpriAllWheLength = 45.894
             BrushSealCost = 2.953
             BrushCost = 3.317
-        ElseIf SurfTreatm = 7 Then
+        ElseIf HubType = 7 Then
             ChMCostOfAxiSpriLength = 66.02
             ChMCostOfAxBiLength = 228.46
             ChMCostOfAxBiAllWheLength = 80
@@ -255,14 +255,14 @@ Module Wheel_Cost
         Dim UnitAssemblCostWheel As Double
 
 
-        ' Rotor material is priced per unit mass by material. Material 6 prices the rib and hub
+        ' Rotor material is priced per unit mass by material. Material 6 prices the rib and foil
         ' masses at different rates.
         If ExchMaterial = 0 Then
             SepCost = ToTRotorMaterialMass * 3.188
         ElseIf ExchMaterial = 1 Then
             SepCost = ToTRotorMaterialMass * 4.959
         ElseIf ExchMaterial = 6 Then
-            SepCost = ChanRibMass * 6.72 + HubMass * 3.188
+            SepCost = ChanRibMass * 6.72 + FoilMass * 3.188
         ElseIf ExchMaterial = 5 Then
             SepCost = ToTRotorMaterialMass * 6.72
         ElseIf ExchMaterial = 4 Then
@@ -275,49 +275,48 @@ Module Wheel_Cost
 
         SeparatorCost = SeratStripPerimeter * 2.77
 
-        ' Bands here split at 1.2 only, unlike the strip bands above. BrushMass holds a cost and
-        ' is summed into WheelCost, not WheelMass.
-        If WheelEntBevTeth = 0 Then
+        ' Bands here split at 1.2 only, unlike the strip bands above.
+        If WheelOrientation = 0 Then
             If ExchDiameterConst >= 0.5 And ExchDiameterConst < 1.2 Then
                 ChamMaterCostBiRibAllWheLength = ChMCostOfAxBiAllWheLength
                 SealingStripCost = 4.804
-                BrushMass = BrushSealCost
+                WheelBrushCost = BrushSealCost
             ElseIf ExchDiameterConst >= 1.2 And ExchDiameterConst <= 2.5 Then
                 ChamMaterCostBiRibAllWheLength = ChMCostOfAxSpriAllWheLength
                 SealingStripCost = 11.883
-                BrushMass = BrushCost
+                WheelBrushCost = BrushCost
             End If
             UnitChamMaterialCost = ChamMaterCostBiRibAllWheLength
             ' GlueMatrMass is the glue weight priced at CostOfMatrGlue. The unpriced weight is
             ' added to WheelMass separately.
             GlueMatrMass = GlueMatrixWeight(ExchDiameterConst, _
-            ExchMaterial, ChannHydrDiam, WheelEntBevTeth) * CostOfMatrGlue
-        ElseIf WheelEntBevTeth = 1 Then
+            ExchMaterial, b, WheelOrientation) * CostOfMatrGlue
+        ElseIf WheelOrientation = 1 Then
             If ExchDiameterConst >= 0.5 And ExchDiameterConst < 1.2 Then
                 ChamMaterCostBiRibAllWheLength = ChMCostOfAxiSpriLength
                 SealingStripCost = 4.804
-                BrushMass = BrushSealCost
+                WheelBrushCost = BrushSealCost
             ElseIf ExchDiameterConst >= 1.2 And ExchDiameterConst <= 2.5 Then
                 ChamMaterCostBiRibAllWheLength = ChMCostOfAxBiLength
                 SealingStripCost = 11.883
-                BrushMass = BrushCost
+                WheelBrushCost = BrushCost
             End If
             UnitChamMaterialCost = ChamMaterCostBiRibAllWheLength
             GlueMatrMass = GlueMatrixWeight(ExchDiameterConst, _
-            ExchMaterial, ChannHydrDiam, WheelEntBevTeth) * CostOfMatrGlue
+            ExchMaterial, b, WheelOrientation) * CostOfMatrGlue
         End If
 
 
         ' Uses the same 6.58 rate per unit of time as the casing assembly in UnitCostCalc.
         UnitAssemblCostWheel = 6.58 * (CutSpokesTime(ExchDiameterConst) + _
-            SpinningTime(ExchDiameterConst, ChannRadius, ChannHydrDiam, _
+            SpinningTime(ExchDiameterConst, ChannRadius, b, _
             ChannThick) + WeldingTime(ExchDiameterConst) + _
             AssemblyWheelTime(ExchDiameterConst) + _
             PackingWheelTime(ExchDiameterConst))
 
 
         WheelCost = SepCost + SealingStripCost + SealingFinCost + UnitChamMaterialCost + _
-        SeparatorCost + BrushMass + GlueMatrMass + SealingFinMass + _
+        SeparatorCost + WheelBrushCost + GlueMatrMass + SealingFinMass + _
             UnitAssemblCostWheel
 
 
@@ -326,7 +325,7 @@ Module Wheel_Cost
         WheelMass = ToTRotorMaterialMass + SeratStripThickness + _
                 SepMass + SeratStripPerimeter + SepLength + Seps_Di + _
                 GlueMatrixWeight(ExchDiameterConst, _
-                ExchMaterial, ChannHydrDiam, WheelEntBevTeth)
+                ExchMaterial, b, WheelOrientation)
 
     End Sub
 

@@ -61,14 +61,14 @@ Public Class PriceTests
         Assert.Equal(0.316, WheelPrice(Vin, Code)(28))
     End Sub
 
-    ' At 1.0 m both wheel types have 8 separators and the same strips.
+    ' At 1.0 m both wheel orientations have 8 separators and the same strips.
     <Fact>
-    Public Sub BothWheelTypesWeighTheSameAtOneMetre()
+    Public Sub BothOrientationsWeighTheSameAtOneMetre()
         Dim Vin() As Double = PriceVin(0)
         Dim Code As String = ""
-        Dim Type0 As Double = WheelPrice(Vin, Code)(25)
+        Dim Horizontal As Double = WheelPrice(Vin, Code)(25)
         Vin(17) = 1
-        Assert.Equal(WheelPrice(Vin, Code)(25), Type0, 6)
+        Assert.Equal(WheelPrice(Vin, Code)(25), Horizontal, 6)
     End Sub
 
     ' 1001: motor 5 on a 1.0 m wheel without casing; 1003: Vin(19) = 1 above 1.8 m; 1004: motor 7

@@ -12,8 +12,6 @@ Public Class CalculationHelper
     ''' ratio. Nothing limits the result to 100.
     ''' </summary>
     Public Shared Function KgToRH(Temp As Double, H2O As Double, lPressure As Double) As Double
-        Dim lKgToRH As Double
-
         ' Adaption loi humide vers loi d'Arden
         Dim WBAR As Double
         Dim PWS As Double
@@ -42,8 +40,7 @@ Public Class CalculationHelper
         ' Calcul de la pression de vapeur de l'inlet
         LPVBAR = WBAR / PWSBAR * 100
 
-        lKgToRH = LPVBAR
-        Return lKgToRH
+        Return LPVBAR
     End Function
 
 End Class

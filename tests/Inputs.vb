@@ -7,7 +7,7 @@ Module Inputs
         Return Vin
     End Function
 
-    ' The rotor of GAPS.md: D 1.0 m, depth 0.2 m, 1.2 kg/s each way at 101325 Pa.
+    ' A rotor of D 1.0 m, depth 0.2 m, 1.2 kg/s each way at 101325 Pa.
     Function RotorVin(Material As Double, A1 As Double, t1 As Double, x1 As Double, t2 As Double, x2 As Double) As Double()
         Return Filled(0, 1.2, 0, t1, x1, 1.2, 0, t2, x2, Material, 1.0, 0, A1, 0.2, 0, 0, 101325)
     End Function
